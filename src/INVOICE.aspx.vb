@@ -274,7 +274,7 @@ Public Class INVOICE
         drM = icmd.ExecuteReader
         If drM.HasRows Then
 
-            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert('Invoice Not Allowed, Already Month Close')", True)
+            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert('Invoice Not Allowed, Already Month Close');", True)
             conMONTH_CLOSE.Close()
             Exit Sub
         End If
@@ -362,10 +362,10 @@ Public Class INVOICE
                                 Try
                                     ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), _
                                               "alert('Total Limit : ' + '" & Format(Convert.ToDouble(txt_credit_limit.Text), "##,###,##0.00") & "'   + ' ' + 'Total Due : ' + " & _
-                                              "'" & Format(due, "##,###,##0.00") & "'  )", True)
+                                              "'" & Format(due, "##,###,##0.00") & "'  );", True)
 
                                 Catch ex As Exception
-                                    ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert( '" + ex.ToString() + "' )", True)
+                                    ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert( '" + ex.ToString() + "' );", True)
                                 End Try
                                 ConLast.Close()
                                 drLast.Close()
@@ -383,7 +383,7 @@ Public Class INVOICE
 
         Else
             MsgBox("Customer Not Found", MsgBoxStyle.Information, "Error")
-            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found')", True)
+            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found');", True)
             Exit Sub
         End If
 

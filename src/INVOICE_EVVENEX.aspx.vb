@@ -230,7 +230,7 @@ Public Class INVOICE_EVVENEX
         ' Stop before the customer lookup so no customer fields are filled for a closed month.
         If dr_cust.HasRows = True Then
 
-            ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Invoice Not Allowed, Already Month Close')", True)
+            ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Invoice Not Allowed, Already Month Close');", True)
             con_cust.Close()
             Exit Sub
         End If
@@ -352,7 +352,7 @@ Public Class INVOICE_EVVENEX
                                     ' The format groups thousands and keeps two decimals, so
                                     ' 1234567.5 shows as 1,234,567.50.
                                     ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Total Limit : ' + '" & Format(Convert.ToDouble(txt_credit_limit.Text), "##,###,##0.00") & "'" _
-                                                                       & "   + ' ' + 'Total Due : ' + '" & Format(db02, "##,###,##0.00") & "'  )", True)
+                                                                       & "   + ' ' + 'Total Due : ' + '" & Format(db02, "##,###,##0.00") & "'  );", True)
 
                                 Catch ex As Exception
 
@@ -375,7 +375,7 @@ Public Class INVOICE_EVVENEX
 
         Else
             MsgBox("Customer Not Found", MsgBoxStyle.Information, "Error")
-            ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found')", True)
+            ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found');", True)
             Exit Sub
 
         End If
