@@ -1,0 +1,34 @@
+-- Sample rows for the start and the tests.
+INSERT INTO PRODUCT (PRODCODE, PRODNAME, PACK_SIZE, BQ1, FQ1) VALUES ('P001', 'Acebrox 30mg', '10x10', 10, 1);
+INSERT INTO PRODUCT (PRODCODE, PRODNAME, PACK_SIZE) VALUES ('P002', 'Bexitol 500mg', '20x10');
+INSERT INTO PRODUCT (PRODCODE, PRODNAME, PACK_SIZE) VALUES ('P003', 'Cardiflo 5mg', '3x10');
+
+INSERT INTO SI_STOCK (PRODCODE, DEPOT_CODE, BALANCE) VALUES ('P001', 'CG', 120);
+INSERT INTO SI_STOCK (PRODCODE, DEPOT_CODE, BALANCE) VALUES ('P002', 'CG', 45);
+INSERT INTO SI_STOCK (PRODCODE, DEPOT_CODE, BALANCE) VALUES ('P003', 'DH', 30);
+
+INSERT INTO SI_CUSTOMER VALUES ('C001', 'Apex Medicine Corner', '12 Lake Road, ', 'Dhaka', 'M01', 'MIO1', 'R', 'A', 'R01', 2.5, 0, 50000, 30);
+INSERT INTO SI_CUSTOMER VALUES ('C002', 'Bright Clinic', '4 Hill Street, ', 'Chittagong', 'M02', 'MIO2', 'C', 'A', 'R02', NULL, 0, 40000, 45);
+INSERT INTO SI_CUSTOMER VALUES ('C003', 'City Doctors Chamber', '7 Mall Road, ', 'Sylhet', 'M03', 'MIO3', 'D', 'A', 'R03', 0, 0, 10000, 15);
+INSERT INTO SI_CUSTOMER VALUES ('C004', 'General Hospital', '1 Park Avenue, ', 'Khulna', 'M04', 'MIO4', 'H', 'A', 'R04', 0, 0, 90000, 60);
+INSERT INTO SI_CUSTOMER VALUES ('C005', 'Institute of Health', '9 College Road, ', 'Rajshahi', 'M05', 'MIO5', 'I', 'A', 'R05', 0, 0, 70000, 60);
+INSERT INTO SI_CUSTOMER VALUES ('C006', 'Wholesale Drug House', '3 Market Lane, ', 'Bogura', 'M06', 'MIO6', 'W', 'A', 'R06', 0, 0, 80000, 30);
+INSERT INTO SI_CUSTOMER VALUES ('C007', 'City Xpress Mart', '5 Station Road, ', 'Comilla', 'M07', 'MIO7', 'X', 'A', 'R07', 0, 0, 5000, 7);
+
+-- C001: credit sales from 2013-08-01 come to 62000 against a limit of 50000; nothing approved is collected.
+INSERT INTO SI_INV_MAIN VALUES ('I0001', 'MIO1', 'C001', '2013-07-15', 10000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0002', 'MIO1', 'C001', '2014-03-10', 12000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0003', 'MIO1', 'C001', '2014-09-01', 30000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0004', 'MIO1', 'C001', '2015-01-10', 20000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0005', 'MIO1', 'C001', '2014-10-01', 7000, 'I', 'N');
+INSERT INTO SI_INV_MAIN VALUES ('I0006', 'MIO1', 'C001', '2014-10-02', 9000, 'C', 'Y');
+INSERT INTO COLLECTION VALUES ('I0003', 'C001', '2014-09-20', 5000, '  ');
+
+-- C002: credit sales of 25000 less 18000 approved; the approved collection covers the oldest invoice.
+INSERT INTO SI_INV_MAIN VALUES ('I0007', 'MIO2', 'C002', '2014-10-05', 15000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0008', 'MIO2', 'C002', '2014-12-20', 10000, 'I', 'Y');
+INSERT INTO SI_INV_MAIN VALUES ('I0009', 'MIO2', 'C002', '2014-12-21', 5000, 'I', 'N');
+INSERT INTO COLLECTION VALUES ('I0007', 'C002', '2014-11-01', 18000, 'A01');
+INSERT INTO COLLECTION VALUES ('I0008', 'C002', '2014-12-30', 2000, NULL);
+
+INSERT INTO SI_MONTH_CLOSE_MARK VALUES ('201405');
