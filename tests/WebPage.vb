@@ -33,9 +33,9 @@ Public Class WebPage
             End Select
         Next
         For Each list As Match In Regex.Matches(Html, "<select name=""(\w+)""")
-            Dim items As String() = Options(list.Groups(1).Value)
-            Dim chosen As String = If(Selected(list.Groups(1).Value), items.FirstOrDefault())
-            If chosen IsNot Nothing Then fields(list.Groups(1).Value) = chosen.Split("="c)(0)
+            Dim listItems As IEnumerable(Of Match) = Items(list.Groups(1).Value)
+            Dim chosen As Match = If(listItems.FirstOrDefault(Function(o) o.Groups(1).Success), listItems.FirstOrDefault())
+            If chosen IsNot Nothing Then fields(list.Groups(1).Value) = WebUtility.HtmlDecode(chosen.Groups(2).Value)
         Next
         For i As Integer = 0 To changes.Length - 1 Step 2
             fields(changes(i)) = changes(i + 1)
@@ -51,14 +51,12 @@ Public Class WebPage
 
     ''' <summary>The items of a drop-down list as value=text.</summary>
     Public Function Options(name As String) As String()
-        Dim list As String = Regex.Match(Html, "<select name=""" & name & """.*?</select>", RegexOptions.Singleline).Value
-        Return Regex.Matches(list, "<option (?:selected=""selected"" )?value=""([^""]*)"">([^<]*)</option>").Select(Function(o) WebUtility.HtmlDecode(o.Groups(1).Value & "=" & o.Groups(2).Value)).ToArray()
+        Return Items(name).Select(Function(o) WebUtility.HtmlDecode(o.Groups(2).Value & "=" & o.Groups(3).Value)).ToArray()
     End Function
 
-    Function Selected(name As String) As String
+    Function Items(name As String) As IEnumerable(Of Match)
         Dim list As String = Regex.Match(Html, "<select name=""" & name & """.*?</select>", RegexOptions.Singleline).Value
-        Dim o As Match = Regex.Match(list, "<option selected=""selected"" value=""([^""]*)"">([^<]*)</option>")
-        Return If(o.Success, o.Groups(1).Value & "=" & o.Groups(2).Value, Nothing)
+        Return Regex.Matches(list, "<option (selected=""selected"" )?value=""([^""]*)"">([^<]*)</option>")
     End Function
 
     ''' <summary>The text of each alert the page shows, its string literals joined; each statement must end with ";".</summary>
