@@ -75,6 +75,7 @@ Module Program
                         Case &H10 ' LOGIN7: any login is accepted
                             packetSize = BitConverter.ToInt32(message, 8)
                             EnvChange(reply, 1, "ERP", "master")
+                            ' collation: a 5-byte new value, an empty old one
                             reply.Write(CByte(&HE3)) : reply.Write(CUShort(8)) : reply.Write(CByte(7)) : reply.Write(CByte(5)) : reply.Write(Collation) : reply.Write(CByte(0))
                             EnvChange(reply, 4, packetSize.ToString(), "4096")
                             Dim name As Byte() = Encoding.Unicode.GetBytes("Microsoft SQL Server")
@@ -89,8 +90,6 @@ Module Program
                             Dim parameters As New List(Of SqliteParameter)
                             Dim statement As String = ReadRpc(message, parameters)
                             Execute(reply, statement, parameters, True)
-                        Case &H6 ' attention
-                            Done(reply, &HFD, &H20, 0)
                     End Select
                     SendMessage(stream, CType(reply.BaseStream, MemoryStream).ToArray(), packetSize)
                 Loop
@@ -153,25 +152,10 @@ Module Program
             r.ReadByte()
             Dim value As Object
             Select Case r.ReadByte()
-                Case &HE7 ' NVARCHAR, PLP when its size is 0xFFFF
-                    Dim max As UShort = r.ReadUInt16()
-                    r.ReadBytes(5)
-                    If max = &HFFFF Then
-                        Dim text As New MemoryStream()
-                        If r.ReadUInt64() = UInt64.MaxValue Then
-                            value = DBNull.Value
-                        Else
-                            Dim chunk As Integer = r.ReadInt32()
-                            While chunk > 0
-                                text.Write(r.ReadBytes(chunk), 0, chunk)
-                                chunk = r.ReadInt32()
-                            End While
-                            value = Encoding.Unicode.GetString(text.ToArray())
-                        End If
-                    Else
-                        Dim length As UShort = r.ReadUInt16()
-                        value = If(length = &HFFFF, DBNull.Value, CObj(Encoding.Unicode.GetString(r.ReadBytes(length))))
-                    End If
+                Case &HE7 ' NVARCHAR: its size and collation, then the value
+                    r.ReadBytes(7)
+                    Dim length As UShort = r.ReadUInt16()
+                    value = If(length = &HFFFF, DBNull.Value, CObj(Encoding.Unicode.GetString(r.ReadBytes(length))))
                 Case &H26 ' INTN
                     r.ReadByte()
                     Select Case r.ReadByte()
@@ -208,6 +192,7 @@ Module Program
 
     Sub Execute(reply As BinaryWriter, sql As String, parameters As List(Of SqliteParameter), rpc As Boolean)
         Dim count As Long
+        Dim command As UShort = &HC1 ' SELECT; SqlClient counts rows affected only for other statements
         Try
             SyncLock Db
                 Using cmd As SqliteCommand = Db.CreateCommand()
@@ -216,6 +201,7 @@ Module Program
                     Using reader As SqliteDataReader = cmd.ExecuteReader()
                         If reader.FieldCount = 0 Then
                             count = reader.RecordsAffected
+                            command = &HC5
                         Else
                             count = WriteResult(reply, reader)
                         End If
@@ -234,11 +220,11 @@ Module Program
             Return
         End Try
         If rpc Then
-            Done(reply, &HFF, &H10, count)
+            Done(reply, &HFF, &H10, count, command)
             reply.Write(CByte(&H79)) : reply.Write(0)
             Done(reply, &HFE, 0, 0)
         Else
-            Done(reply, &HFD, &H10, count)
+            Done(reply, &HFD, &H10, count, command)
         End If
     End Sub
 
@@ -260,7 +246,7 @@ Module Program
             If kinds(i) Is Nothing Then kinds(i) = "N"
             Dim column As Integer = i
             If kinds(i) = "I" AndAlso rows.Any(Function(x) TypeOf x(column) Is Long AndAlso (CLng(x(column)) > Integer.MaxValue OrElse CLng(x(column)) < Integer.MinValue)) Then kinds(i) = "L"
-            reply.Write(0) : reply.Write(CUShort(1))
+            reply.Write(0) : reply.Write(CUShort(1)) ' user type, nullable
             Select Case kinds(i)
                 Case "N" : reply.Write(CByte(&HE7)) : reply.Write(CUShort(8000)) : reply.Write(Collation)
                 Case "I" : reply.Write(CByte(&H26)) : reply.Write(CByte(4))
@@ -322,7 +308,7 @@ Module Program
         reply.Write(CByte(oldValue.Length)) : reply.Write(Encoding.Unicode.GetBytes(oldValue))
     End Sub
 
-    Sub Done(reply As BinaryWriter, token As Byte, status As UShort, count As Long)
-        reply.Write(token) : reply.Write(status) : reply.Write(CUShort(&HC1)) : reply.Write(count)
+    Sub Done(reply As BinaryWriter, token As Byte, status As UShort, count As Long, Optional command As UShort = &HC1)
+        reply.Write(token) : reply.Write(status) : reply.Write(command) : reply.Write(count)
     End Sub
 End Module
