@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports Xunit
-
 ''' <summary>
 ''' The jobs of both pages, driven over HTTP through the host and the SQL Server stand-in that
 ''' host/site test starts, against the rows of src/App_Data/Sample.sql.

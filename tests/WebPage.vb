@@ -1,8 +1,3 @@
-Imports System.Net
-Imports System.Net.Http
-Imports System.Text.RegularExpressions
-Imports Xunit
-
 ''' <summary>
 ''' A page of the site as a browser holds it: the HTML last served, whose form fields are posted
 ''' back with each change, as a browser submits the form.

@@ -3,13 +3,6 @@
 ' port of the loopback, and hands each statement to one in-memory SQLite database shared by all
 ' connections, after turning the T-SQL that the pages send into SQLite's (see Translate).
 ' At start it runs src/App_Data/ERP.sql, then each SQL file named on the command line.
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports Microsoft.Data.Sqlite
 
 Module Program
     Const Port As Integer = 1433
