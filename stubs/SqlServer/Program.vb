@@ -202,6 +202,7 @@ Module Program
                 End Using
             End SyncLock
         Catch ex As Exception
+            reply.BaseStream.SetLength(0) ' drops any part of a result written before the failure
             Dim text As Byte() = Encoding.Unicode.GetBytes(ex.Message)
             Dim server As Byte() = Encoding.Unicode.GetBytes("SQLEXPRESS")
             reply.Write(CByte(&HAA)) : reply.Write(CUShort(14 + text.Length + server.Length))
