@@ -7,7 +7,7 @@ Public Class INVOICE
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
         If Not IsPostBack Then
             PubVar.sDBN = "SQLEXPRESS"
-            PubVar.strCONN = "Server=.\" & PubVar.sDBN & " ;Database=ERP ; User id = YOUR_DB_USER; password = YOUR_DB_PASSWORD;"
+            PubVar.strCONN = "Server=.\" & PubVar.sDBN & " ;Database=ERP ; User id = " & WebConfigurationManager.AppSettings("DbUser") & "; password = " & WebConfigurationManager.AppSettings("DbPassword") & ";"
 
             ' Defaults the dates to today and tomorrow.
             txt_date1.Text = Date.Today

@@ -8,7 +8,7 @@ Public Class INVOICE_EVVENEX
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then
             PubVar.sDBN = "SQLEXPRESS"
-            PubVar.strCONN = "Server=.\" & PubVar.sDBN & " ;Database=ERP ; User id = app_user; password = <password>;"
+            PubVar.strCONN = "Server=.\" & PubVar.sDBN & " ;Database=ERP ; User id = " & WebConfigurationManager.AppSettings("DbUser") & "; password = " & WebConfigurationManager.AppSettings("DbPassword") & ";"
 
             txt_date1.Text = Date.Today
             ' Both dates are stored as text in the server culture, which the month-close check
