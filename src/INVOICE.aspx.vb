@@ -446,10 +446,12 @@ Public Class INVOICE
             Dim indexBins As Integer = 0
             If dr.HasRows Then
                 Do While dr.Read()
-                    ' indexBins stays 0, so only BQ1 and FQ1 fill slot 0. Every other slot keeps
-                    ' the 0 set above and is skipped by the bq > 0 test.
-                    bq(indexBins) = dr("BQ" & "1").ToString()
-                    fq(indexBins) = dr("FQ" & "1").ToString()
+                    ' Slot indexBins holds slab BQ(indexBins + 1) and FQ(indexBins + 1); a slab
+                    ' stored as 0 is skipped by the bq > 0 test.
+                    For indexBins = 0 To 9
+                        bq(indexBins) = dr("BQ" & indexBins + 1).ToString()
+                        fq(indexBins) = dr("FQ" & indexBins + 1).ToString()
+                    Next
                 Loop
             Else
                 Console.WriteLine("No rows found.")

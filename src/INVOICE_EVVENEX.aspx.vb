@@ -457,10 +457,12 @@ Public Class INVOICE_EVVENEX
             If dr.HasRows Then
                 While dr.Read
 
-                    ' j stays 0, so only tier 0 is loaded from BQ1/FQ1. A second row would
-                    ' overwrite it.
-                    QTY(j) = dr("BQ1").ToString()
-                    FREE(j) = dr("FQ1").ToString()
+                    ' Tier j is loaded from BQ(j + 1) and FQ(j + 1). A second row would
+                    ' overwrite them.
+                    For j = 0 To 9
+                        QTY(j) = dr("BQ" & j + 1).ToString()
+                        FREE(j) = dr("FQ" & j + 1).ToString()
+                    Next
 
                 End While
             Else

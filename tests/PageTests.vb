@@ -124,8 +124,10 @@ Public Class PageTests
 
     <Theory, MemberData(NameOf(Pages))>
     Sub FreeQuantityComesFromTheSlab(page As String)
-        ' P001 gives 1 free for each 10 bought.
-        Assert.Equal("2", PickProduct(page, "P001").Post("txt_qty", "25", "btn_search", "Search").Value("Text3"))
+        ' P001 gives 1 free for each 10 bought, and 6 for each 50: 120 takes 2 x 50 and 2 x 10.
+        Dim picked As WebPage = PickProduct(page, "P001")
+        Assert.Equal("2", picked.Post("txt_qty", "25", "btn_search", "Search").Value("Text3"))
+        Assert.Equal("14", picked.Post("txt_qty", "120", "btn_search", "Search").Value("Text3"))
     End Sub
 
     <Theory, MemberData(NameOf(Pages))>
