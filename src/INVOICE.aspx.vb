@@ -410,9 +410,7 @@ Public Class INVOICE
         Dim cn As Integer = 0
         Dim i As Integer = 0
 
-        ' Converts the text implicitly and throws if it is not numeric. This line sits outside the
-        ' Try.
-        Dim q As Double = txt_qty.Text
+        Dim q As Double
         Dim f As Integer
         Dim str As String
         Try
@@ -426,6 +424,10 @@ Public Class INVOICE
         End Try
 
         Try
+            ' A stale count from an earlier search is cleared; text that is not numeric throws here
+            ' and is reported by the Catch.
+            Me.Text3.Text = ""
+            q = txt_qty.Text
             str = "SELECT B.BQ1, B.BQ2, B.BQ3, B.BQ4, B.BQ5, B.BQ6, B.BQ7, B.BQ8, B.BQ9, B.BQ10, " & _
                 "            B.FQ1, B.FQ2, B.FQ3, B.FQ4, B.FQ5, B.FQ6, B.FQ7, B.FQ8, B.FQ9, B.FQ10 " & _
                 "        FROM PRODUCT B " & _

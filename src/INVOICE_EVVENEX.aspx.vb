@@ -411,8 +411,7 @@ Public Class INVOICE_EVVENEX
         nTot1 = 0
         nTot2 = 0
 
-        ' A non-numeric quantity throws here, outside the Try below.
-        Dim qty1 As Double = txt_qty.Text
+        Dim qty1 As Double
 
         Try
 
@@ -429,6 +428,10 @@ Public Class INVOICE_EVVENEX
         End Try
 
         Try
+            ' A stale count from an earlier search is cleared; a non-numeric quantity throws here
+            ' and is reported by the Catch.
+            Text3.Text = ""
+            qty1 = txt_qty.Text
             sStr = "SELECT B.BQ1, B.BQ2, B.BQ3, B.BQ4, B.BQ5, B.BQ6, B.BQ7, B.BQ8, B.BQ9, B.BQ10, 
                     B.FQ1, B.FQ2, B.FQ3, B.FQ4, B.FQ5, B.FQ6, B.FQ7, B.FQ8, B.FQ9, B.FQ10
             FROM PRODUCT B 

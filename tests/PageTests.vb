@@ -133,8 +133,11 @@ Public Class PageTests
     <Theory, MemberData(NameOf(Pages))>
     Sub NoFreeQuantityBelowTheSlabOrWithoutAQuantity(page As String)
         Dim picked As WebPage = PickProduct(page, "P001")
-        Assert.Equal("", picked.Post("txt_qty", "9", "btn_search", "Search").Value("Text3"))
+        Assert.Equal("", picked.Post("txt_qty", "25", "btn_search", "Search").Post("txt_qty", "9", "btn_search", "Search").Value("Text3"))
         Assert.Equal("", picked.Post("txt_qty", "", "btn_search", "Search").Value("Text3"))
+        Dim notANumber As WebPage = picked.Post("txt_qty", "abc", "btn_search", "Search")
+        Assert.Equal("", notANumber.Value("Text3"))
+        Assert.Contains(notANumber.Alerts(), Function(a) a.Contains("abc"))
     End Sub
 
     <Theory, MemberData(NameOf(Pages))>

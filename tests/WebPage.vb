@@ -56,10 +56,10 @@ Public Class WebPage
 
     ''' <summary>The text of each alert the page shows, its string literals joined; each statement must end with ";".</summary>
     Public Function Alerts() As String()
-        Return Regex.Matches(Html, "alert\(((?:'[^']*'|""[^""]*""|[^'""()])*)\)(;?)").Select(
+        Return Regex.Matches(Html, "alert\(((?:'[^']*'|""(?:\\.|[^""\\])*""|[^'""()])*)\)(;?)").Select(
             Function(a)
                 Assert.Equal(";", a.Groups(2).Value)
-                Return String.Concat(Regex.Matches(a.Groups(1).Value, "'([^']*)'|""([^""]*)""").Select(Function(s) s.Groups(1).Value & s.Groups(2).Value))
+                Return String.Concat(Regex.Matches(a.Groups(1).Value, "'([^']*)'|""((?:\\.|[^""\\])*)""").Select(Function(s) s.Groups(1).Value & s.Groups(2).Value))
             End Function).ToArray()
     End Function
 
