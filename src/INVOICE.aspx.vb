@@ -369,6 +369,7 @@ Public Class INVOICE
                                 End Try
                                 ConLast.Close()
                                 drLast.Close()
+                                conMONTH_CLOSE.Close()
                                 Exit Sub
                             End If
 
@@ -376,6 +377,8 @@ Public Class INVOICE
                         Loop
 
                     End If
+                    drLast.Close()
+                    ConLast.Close()
 
                 End If
 
@@ -384,6 +387,7 @@ Public Class INVOICE
         Else
             MsgBox("Customer Not Found", MsgBoxStyle.Information, "Error")
             ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found');", True)
+            conMONTH_CLOSE.Close()
             Exit Sub
         End If
 

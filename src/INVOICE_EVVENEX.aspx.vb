@@ -359,6 +359,7 @@ Public Class INVOICE_EVVENEX
                                 End Try
                                 con_dueL.Close()
                                 dr_due.Close()
+                                con_cust.Close()
 
                                 Exit Sub
 
@@ -366,6 +367,8 @@ Public Class INVOICE_EVVENEX
                         End While
 
                     End If
+                    dr_due.Close()
+                    con_dueL.Close()
 
 
                 End If
@@ -376,6 +379,7 @@ Public Class INVOICE_EVVENEX
         Else
             MsgBox("Customer Not Found", MsgBoxStyle.Information, "Error")
             ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Customer Not Found');", True)
+            con_cust.Close()
             Exit Sub
 
         End If
