@@ -241,9 +241,11 @@ Public Class INVOICE
                     End If
                 End If
             Loop
-            txt_last_due.Text = FirstDueDays
             CreditDays = FirstDueDays
         End If
+        txt_last_due.Text = FirstDueDays
+        dr.Close()
+        con.Close()
 
 
     End Function

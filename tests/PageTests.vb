@@ -116,9 +116,10 @@ Public Class PageTests
     <Theory>
     <InlineData("C001", "2014-09-01")>
     <InlineData("C002", "2014-12-20")>
+    <InlineData("C003", Nothing)>
     Sub LastDueDaysIsTheAgeOfTheOldestInvoiceThatCollectionsDoNotCover(code As String, oldestDue As String)
-        ' C001 has no approved collection; C002's 18000 covers its invoice of 15000 but not the next of 10000.
-        Dim expected As Integer = (Date.Today - Date.Parse(oldestDue, CultureInfo.InvariantCulture)).Days
+        ' C001 has no approved collection; C002's 18000 covers its invoice of 15000 but not the next of 10000; C003 has no invoice.
+        Dim expected As Integer = If(oldestDue Is Nothing, 0, (Date.Today - Date.Parse(oldestDue, CultureInfo.InvariantCulture)).Days)
         Assert.Equal(expected.ToString(), Search("INVOICE.aspx", code, credit:=True).Value("txt_last_due"))
     End Sub
 
