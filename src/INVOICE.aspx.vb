@@ -167,7 +167,7 @@ Public Class INVOICE
     ''' </summary>
     Public Function CreditDays(ByVal CustCode As String) As Integer
         Dim dr As SqlDataReader, CurrDays As Integer, FirstDueDays As Integer
-        Dim ToDayDate As Date, InvDate As Date, DueDays As Integer, TotalDueDays As Integer
+        Dim ToDayDate As Date, InvDate As Date, TotalDueDays As Integer
         Dim CollAmt As Double, FirstDue As Double, CollAmtRem As Double
         Dim str As String
         ' The UNION takes its column names from the first SELECT, so collection amounts are also
@@ -406,14 +406,8 @@ Public Class INVOICE
         Dim bq(10) As Object
         Dim fq(10) As Object
 
-        Dim depot_code As String = "CG"
-        Dim com As New SqlCommand()
-        Dim da As SqlDataAdapter
-        Dim ds As New DataSet
-
         Dim con As New SqlConnection(PubVar.strCONN)
 
-        Dim cn As Integer = 0
         Dim i As Integer = 0
 
         Dim q As Double
@@ -494,10 +488,6 @@ Public Class INVOICE
 
         Finally
         End Try
-
-        If cn = 0 Then
-
-        End If
 
 
     End Sub

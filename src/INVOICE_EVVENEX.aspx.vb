@@ -398,22 +398,11 @@ Public Class INVOICE_EVVENEX
         End If
         Dim QTY() As Object = New [Object](10) {}
         Dim FREE() As Object = New [Object](10) {}
-        Dim sqlCmd As New SqlCommand
-        Dim sda As SqlDataAdapter
-
-        Dim ds01 As New DataSet()
-
-        Dim sCustCode As String
-        Dim nTot, nTot1, nTot2 As Integer
+        Dim nTot As Integer
         Dim sStr As String
-        Dim sDcode As String
         Dim cmdCustProduct As SqlCommand
 
-        sDcode = "CG"
-
         Dim sqlConn As New SqlConnection(PubVar.strCONN)
-        nTot1 = 0
-        nTot2 = 0
 
         Dim qty1 As Double
 
@@ -506,10 +495,6 @@ Public Class INVOICE_EVVENEX
 
 
         End Try
-
-        If nTot1 = 0 Then
-            Exit Sub
-        End If
 
     End Sub
 
