@@ -202,16 +202,16 @@ Public Class INVOICE_EVVENEX
 
     Protected Sub btn_customer_search_Click(sender As Object, e As EventArgs) Handles btn_search.Click
         Dim con_cust As New SqlConnection(PubVar.strCONN)
-        Dim con_dueL As New SqlConnection(PubVar.strCONN)
+        Dim con_due As New SqlConnection(PubVar.strCONN)
         Dim cmd_cust As SqlCommand
         Dim cmd_due As SqlCommand
         Dim dr_cust As SqlDataReader
         Dim dr_due As SqlDataReader
         Dim str_cust As String
-        Dim str_proc_status As String
+        Dim str_cr_status As String
         Dim db_block_amt As Double
         Dim str_route As String
-        Dim db_due_limit As Double
+        Dim db_s_disc As Double
 
         ' Convert.ToDateTime parses with the server culture; text that cannot be parsed throws
         ' here, before any check runs.
@@ -262,7 +262,7 @@ Public Class INVOICE_EVVENEX
                 txt_route.Text = dr_cust("route_code")
                 str_route = dr_cust("route_code")
                 ' An empty S_DISC is taken as 0.
-                db_due_limit = IIf(dr_cust("S_DISC").ToString = "", 0, dr_cust("S_DISC"))
+                db_s_disc = IIf(dr_cust("S_DISC").ToString = "", 0, dr_cust("S_DISC"))
 
 
                 ' These tests run in sequence; no label matches a later code, so at most one
@@ -297,20 +297,20 @@ Public Class INVOICE_EVVENEX
                 ' below runs only in that case.
                 If CheckBox1.Checked = True Then
                     txt_inv_type.Text = "Credit"
-                    str_proc_status = "Y"
+                    str_cr_status = "Y"
 
                     txt_credit_limit.Text = dr_cust("credit_amount")
                     txt_credit_days.Text = dr_cust("credit_days")
 
                 Else
                     txt_inv_type.Text = "Cash"
-                    str_proc_status = "N"
+                    str_cr_status = "N"
                 End If
 
-                If str_proc_status = "Y" Then
+                If str_cr_status = "Y" Then
 
-                    Dim db01 As Double
-                    Dim db02 As Double
+                    Dim db_avai_limit As Double
+                    Dim db_due As Double
 
                     ' Dues are the credit invoices with status 'I' from a fixed yyyyMMdd cut-off,
                     ' minus collections with a non-blank COL_APPRO for the same customer. Style
@@ -323,10 +323,10 @@ Public Class INVOICE_EVVENEX
       "        AND B.TRNSTATUS = 'I' AND B.CREDIT_STATUS = 'Y' 
         AND CONVERT(CHAR(8),B.INV_DATE, 112) >= '20130801'  "
 
-                    con_dueL.Open()
+                    con_due.Open()
 
 
-                    cmd_due = New SqlCommand(str_cust, con_dueL)
+                    cmd_due = New SqlCommand(str_cust, con_due)
                     cmd_due.Parameters.AddWithValue("@cust_code", txt_cust_code.Text)
 
                     dr_due = cmd_due.ExecuteReader()
@@ -335,12 +335,12 @@ Public Class INVOICE_EVVENEX
 
                         While dr_due.Read
 
-                            db02 = Convert.ToDouble(dr_due("SALES_AMT")) - Convert.ToDouble(dr_due("C_AMT"))
-                            txt_credit_dues.Text = db02
+                            db_due = Convert.ToDouble(dr_due("SALES_AMT")) - Convert.ToDouble(dr_due("C_AMT"))
+                            txt_credit_dues.Text = db_due
                             ' The available limit never goes below zero. For example, a limit of
                             ' 50000 with dues of 62000 gives 0, and dues of 20000 give 30000.
-                            db01 = IIf(Convert.ToDouble(txt_credit_limit.Text) - db02 < 0, 0, Convert.ToDouble(txt_credit_limit.Text) - db02)
-                            txt_avai_limit.Text = db01
+                            db_avai_limit = IIf(Convert.ToDouble(txt_credit_limit.Text) - db_due < 0, 0, Convert.ToDouble(txt_credit_limit.Text) - db_due)
+                            txt_avai_limit.Text = db_avai_limit
 
                             ' A zero available limit shows the limit and dues, then stops the
                             ' lookup for this customer.
@@ -352,12 +352,12 @@ Public Class INVOICE_EVVENEX
                                     ' The format groups thousands and keeps two decimals, so
                                     ' 1234567.5 shows as 1,234,567.50.
                                     ScriptManager.RegisterStartupScript(Page, Page.GetType(), Guid.NewGuid().ToString(), "alert('Total Limit : ' + '" & Format(Convert.ToDouble(txt_credit_limit.Text), "##,###,##0.00") & "'" _
-                                                                       & "   + ' ' + 'Total Due : ' + '" & Format(db02, "##,###,##0.00") & "'  );", True)
+                                                                       & "   + ' ' + 'Total Due : ' + '" & Format(db_due, "##,###,##0.00") & "'  );", True)
 
                                 Catch ex As Exception
 
                                 End Try
-                                con_dueL.Close()
+                                con_due.Close()
                                 dr_due.Close()
                                 con_cust.Close()
 
@@ -368,7 +368,7 @@ Public Class INVOICE_EVVENEX
 
                     End If
                     dr_due.Close()
-                    con_dueL.Close()
+                    con_due.Close()
 
 
                 End If
