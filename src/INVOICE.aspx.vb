@@ -478,7 +478,7 @@ Public Class INVOICE
                     Exit For
                 End If
                 ' Stops once the remaining quantity is used up.
-                If Not q <> 0 Then
+                If q = 0 Then
                     Exit For
                 End If
 

@@ -185,8 +185,8 @@ Public Class INVOICE_EVVENEX
         BindGrid()
 
         'Clear the inputs
-        txt_mpo.Text = [String].Empty
-        txt_market.Text = [String].Empty
+        txt_mpo.Text = String.Empty
+        txt_market.Text = String.Empty
     End Sub
 
     Protected Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -396,8 +396,8 @@ Public Class INVOICE_EVVENEX
         If txt_stock.Text = "" Then
             Exit Sub
         End If
-        Dim QTY() As Object = New [Object](10) {}
-        Dim FREE() As Object = New [Object](10) {}
+        Dim QTY() As Object = New Object(10) {}
+        Dim FREE() As Object = New Object(10) {}
         Dim nTot As Integer
         Dim sStr As String
         Dim cmdCustProduct As SqlCommand
